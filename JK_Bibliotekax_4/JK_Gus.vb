@@ -31,7 +31,7 @@ Public Module JK_Gus
             End If
             Dim _Odpowiedz As String = _Klient.UploadString(_Adres, _Koperta)
             ' Odpowiedź może przyjść w częściach MIME: koperta jest od "<s:Envelope" (dowolny prefiks).
-            Dim _Poczatek As Integer = _Odpowiedz.IndexOf("<", _Odpowiedz.IndexOf(":Envelope") - 10)
+            Dim _Poczatek As Integer = _Odpowiedz.LastIndexOf("<", _Odpowiedz.IndexOf(":Envelope"))
             Dim _Koniec As Integer = _Odpowiedz.LastIndexOf("Envelope>") + 9
             Dim _Xml As XDocument = XDocument.Parse(_Odpowiedz.Substring(_Poczatek, _Koniec - _Poczatek))
             Return _Xml.Descendants().First(Function(x) x.Name.LocalName = _Akcja & "Result").Value
@@ -51,7 +51,7 @@ Public Module JK_Gus
             Dim _Wynik As String = Wywolaj("DaneSzukajPodmioty", "<ns:pParametryWyszukiwania><dat:Nipy>" & System.Security.SecurityElement.Escape(String.Join(",", _Numery)) & "</dat:Nipy></ns:pParametryWyszukiwania>", _Sid)
 
             If _Wynik.Trim <> "" Then
-                For Each _Dane As XElement In XDocument.Parse(_Wynik).Root.Elements("dane")
+                For Each _Dane As XElement In XDocument.Parse(_Wynik).Root.Elements("dane").Where(Function(d) d.Element("Nip") IsNot Nothing)
                     Dim _Nazwa As String = _Dane.Element("Nazwa")?.Value & ""
                     Dim _Podmiot As New Podmiot With {
                         .Nip = _Dane.Element("Nip")?.Value & "",

@@ -421,9 +421,9 @@ Public Class Form1
 
 
                                 ss = ss & "" _
-                                    & vbCrLf & "<TypKursuWaluty>" & IIf(CheckBox_Kurs_Reczny.Checked, "<-->", ComboBox_Waluta.SelectedValue.ToString.Trim) & "</TypKursuWaluty>"
+                                    & vbCrLf & "<TypKursuWaluty>" & If(CheckBox_Kurs_Reczny.Checked, "<-->", ComboBox_Waluta.SelectedValue.ToString.Trim) & "</TypKursuWaluty>"
                                 ss = ss & "" _
-                                    & vbCrLf & "<TypKursuWalutyDoVAT>" & IIf(CheckBox_Kurs_Reczny.Checked, "<-->", ComboBox_Waluta.SelectedValue.ToString.Trim) & "</TypKursuWalutyDoVAT>"
+                                    & vbCrLf & "<TypKursuWalutyDoVAT>" & If(CheckBox_Kurs_Reczny.Checked, "<-->", ComboBox_Waluta.SelectedValue.ToString.Trim) & "</TypKursuWalutyDoVAT>"
 
                                 ' When the row flags VAT paid in PLN, a second WalutaDoVAT with
                                 ' PLN follows the one carrying the document currency.
