@@ -43,11 +43,16 @@ Public Class BibliotekaTests
                          _Forma.TSMI_Parametry.PerformClick()
 
                          Assert.Equal("Nie", _Przed)
-                         Assert.True(Odczytaj_Parametry_Kolumn())
-                         Assert.Equal("TrN_Waluta#Kod", __Waluta)
+                         Assert.Equal("TrN_Waluta#Kod", Waluta_Po_Odczytaniu_Parametrow())
                          Assert.Equal("Tak", Rejestr_Odczytaj("Czy jest obsługa kont po stronie XL-a <Tak/Nie>", False))
                      End Sub)
     End Sub
+
+    ' Osobna metoda: Module_KNT czyta rejestr przy pierwszym użyciu, które musi przyjść po Form1.New.
+    Private Function Waluta_Po_Odczytaniu_Parametrow() As String
+        Assert.True(Odczytaj_Parametry_Kolumn())
+        Return __Waluta
+    End Function
 
     <Fact>
     Public Sub Tabela_Insert_zwraca_nowy_identyfikator()

@@ -104,8 +104,24 @@ Friend Module Pomocnik
         Return Kliknij(_Forma.Button_WczytajDane)
     End Function
 
+    ''' <summary>
+    ''' Wiersze ostatniego wczytania (Module_KNT._DataTable). Osobna metoda, bo Module_KNT czyta rejestr
+    ''' przy pierwszym użyciu, które musi przyjść po Form1.New.
+    ''' </summary>
+    Public Function Wczytane_Wiersze() As DataTable
+        Return _DataTable
+    End Function
+
     Public Function Dokumenty_W_Siatce(ByVal _Forma As Form1) As String()
         Return _Forma.DGV.Rows.Cast(Of DataGridViewRow).Select(Function(w) w.Cells("DGV_Dokument").Value.ToString).ToArray
+    End Function
+
+End Module
+
+Friend Module Pomocnik_Statusu
+
+    Public Function Tekst_Okna_Statusu() As String
+        Return Application.OpenForms.OfType(Of Form_Status).Single.RTB_Opis.Text
     End Function
 
 End Module
