@@ -1,7 +1,3 @@
-Imports System.Configuration
-Imports System.Net
-Imports System.Xml.Linq
-
 ''' <summary>
 ''' Klient usługi rejestru GUS (SOAP 1.2) pod adresem "GUS_Adres" z kluczem "GUS_Klucz" z App.config.
 ''' </summary>

@@ -1,5 +1,3 @@
-Imports Microsoft.Win32
-
 ''' <summary>
 ''' Parametry programu w rejestrze, w kluczu Software\&lt;nazwa programu&gt; (HKCU albo HKLM).
 ''' </summary>

@@ -1,7 +1,3 @@
-Imports System.Configuration
-Imports System.Data.Common
-Imports System.Net
-
 ''' <summary>
 ''' Połączenie z bazą danych i licencja programu.
 ''' </summary>

@@ -1,5 +1,3 @@
-Imports System.Data.Common
-
 ''' <summary>
 ''' Polecenia SQL na połączeniu, które otworzył Ustal_Connection. Błędy trafiają do wywołującego.
 ''' </summary>

@@ -39,6 +39,6 @@ fi
 
 if [ -z "${DISPLAY:-}" ]; then
   export DISPLAY=:99
-  [ -e /tmp/.X11-unix/X99 ] || { nohup Xvfb :99 -screen 0 1280x1024x24 >/tmp/Xvfb.log 2>&1 & sleep 2; }
+  pgrep -f "Xvfb :99" >/dev/null || { nohup Xvfb :99 -screen 0 1280x1024x24 >/tmp/Xvfb.log 2>&1 & sleep 2; }
 fi
 export MONO_IOMAP=all

@@ -1,6 +1,3 @@
-Imports System.Collections.Concurrent
-Imports System.Threading
-
 ''' <summary>
 ''' Wspólne dla testów: jeden wątek okien dla wszystkich testów, Form1 otwarty jak przez
 ''' My.Application z parametrami domyślnymi, kliknięcie, które zamyka i zbiera komunikaty.

@@ -3,9 +3,6 @@
 '   (tylko ze znanym "sid" w nagłówku HTTP) odpowiada danymi z pliku podmioty.xml;
 ' - serwera licencji (/licencja): zawsze odmawia.
 ' Port z argumentu albo z App.config (Port).
-Imports System.Configuration
-Imports System.Net
-Imports System.Xml.Linq
 
 Module Serwer
 

@@ -1,7 +1,6 @@
 ' Zastępczy dostawca ADO.NET (stand-in) w miejscu SQL Server: połączenia Npgsql z PostgreSQL, polecenia
 ' przepisywane z T-SQL tylko tam, gdzie parser PostgreSQL go nie przyjmuje (Polecenie.Przepisz).
 ' Rejestrowany w App.config (system.data, invariant JK.SqlZastepczy); program go nie referuje.
-Imports Npgsql
 
 Public NotInheritable Class Fabryka
     Inherits DbProviderFactory

@@ -1,6 +1,4 @@
 ' Zastępczy dostawca ADO.NET (stand-in): polecenie, które przepisuje T-SQL i oddaje je NpgsqlCommand.
-Imports System.Text.RegularExpressions
-Imports Npgsql
 
 Public NotInheritable Class Polecenie
     Inherits DbCommand
