@@ -68,15 +68,7 @@ Friend Module Pomocnik
     ''' Klika przycisk; każdy komunikat JK_Komunikat zamyka jego przyciskiem i zwraca jako
     ''' "kolor tła: tekst".
     ''' </summary>
-    Public Function Kliknij(ByVal _Przycisk As ToolStripItem) As List(Of String)
-        Return Zamykaj_Komunikaty(AddressOf _Przycisk.PerformClick)
-    End Function
-
     Public Function Kliknij(ByVal _Przycisk As Button) As List(Of String)
-        Return Zamykaj_Komunikaty(AddressOf _Przycisk.PerformClick)
-    End Function
-
-    Private Function Zamykaj_Komunikaty(ByVal _Akcja As Action) As List(Of String)
         Dim _Komunikaty As New List(Of String)
         Using _Zegar As New System.Windows.Forms.Timer With {.Interval = 50}
             AddHandler _Zegar.Tick, Sub()
@@ -86,7 +78,7 @@ Friend Module Pomocnik
                                         Next
                                     End Sub
             _Zegar.Start()
-            _Akcja()
+            _Przycisk.PerformClick()
         End Using
         Return _Komunikaty
     End Function
