@@ -24,13 +24,14 @@ Public Class Form_Parametry
 
             For Each _Parametr In _Grupa
                 Dim _Pole As Control
+                Dim _Wartosc As String = Rejestr_Odczytaj(_Parametr.Nazwa, False)
                 If _Parametr.Dozwolone IsNot Nothing Then
                     Dim _Wybor As New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList}
                     _Wybor.Items.AddRange(_Parametr.Dozwolone)
-                    _Wybor.SelectedItem = _Parametr.Dozwolone.FirstOrDefault(Function(w) w.ToUpper = Rejestr_Odczytaj(_Parametr.Nazwa, False).Trim.ToUpper)
+                    _Wybor.SelectedItem = _Parametr.Dozwolone.FirstOrDefault(Function(w) w.ToUpper = _Wartosc.Trim.ToUpper)
                     _Pole = _Wybor
                 Else
-                    _Pole = New TextBox With {.Text = Rejestr_Odczytaj(_Parametr.Nazwa, False)}
+                    _Pole = New TextBox With {.Text = _Wartosc}
                 End If
                 _Pole.Name = _Parametr.Nazwa
                 _Pole.Dock = DockStyle.Fill

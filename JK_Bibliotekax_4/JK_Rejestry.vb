@@ -9,10 +9,8 @@ Public Module JK_Rejestry
     Public JK_Rejestry_CurrentUser As Boolean = False
 
     Private Function Klucz() As RegistryKey
-        Dim _Program As String = "JK_Bibliotekax_4"
-        If System.Reflection.Assembly.GetEntryAssembly() IsNot Nothing Then
-            _Program = System.Reflection.Assembly.GetEntryAssembly().GetName().Name
-        End If
+        Dim _Wejscie As System.Reflection.Assembly = System.Reflection.Assembly.GetEntryAssembly()
+        Dim _Program As String = If(_Wejscie Is Nothing, "JK_Bibliotekax_4", _Wejscie.GetName().Name)
         Return IIf(JK_Rejestry_CurrentUser, Registry.CurrentUser, Registry.LocalMachine).CreateSubKey("Software\" & _Program)
     End Function
 

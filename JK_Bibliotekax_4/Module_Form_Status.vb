@@ -29,7 +29,7 @@ Public Module Module_Form_Status
         If Not _Okno.Visible Then
             _Okno.Show()
         End If
-        Application.DoEvents()
+        oo()
     End Sub
 
     ''' <summary>

@@ -105,10 +105,6 @@ Friend Module Pomocnik
         Return _Forma.DGV.Rows.Cast(Of DataGridViewRow).Select(Function(w) w.Cells("DGV_Dokument").Value.ToString).ToArray
     End Function
 
-End Module
-
-Friend Module Pomocnik_Statusu
-
     Public Function Tekst_Okna_Statusu() As String
         Return Application.OpenForms.OfType(Of Form_Status).Single.RTB_Opis.Text
     End Function
