@@ -355,9 +355,9 @@ Public Class Form1
                             _Temp = wiersz(__Sposob_rozliczenia).ToString.ToUpper & ""
 
                             ' Mapping pairs are applied in list order as plain substring
-                            ' replacements on the upper-cased value, so order matters. With a pair
-                            ' 1→krajowa placed before 10, the value 10 becomes KRAJOWA0 and
-                            ' matches no case. A value that matches no case writes no Export
+                            ' replacements on the upper-cased value, so order matters: the default
+                            ' lists 10 and 12 before 1, since 1→krajowa would turn 10 into
+                            ' KRAJOWA0. A value that matches no case writes no Export
                             ' element.
                             For Each el In __Sposob_rozliczenia_Mapowanie
                                 _Temp = _Temp.Replace(el(0).ToString.Trim.ToUpper, el(1).ToString.Trim.ToUpper)
@@ -421,9 +421,9 @@ Public Class Form1
 
 
                                 ss = ss & "" _
-                                    & vbCrLf & "<TypKursuWaluty>" & If(CheckBox_Kurs_Reczny.Checked, "<-->", ComboBox_Waluta.SelectedValue.ToString.Trim) & "</TypKursuWaluty>"
+                                    & vbCrLf & "<TypKursuWaluty>" & If(CheckBox_Kurs_Reczny.Checked, "&lt;--&gt;", ComboBox_Waluta.SelectedValue.ToString.Trim) & "</TypKursuWaluty>"
                                 ss = ss & "" _
-                                    & vbCrLf & "<TypKursuWalutyDoVAT>" & If(CheckBox_Kurs_Reczny.Checked, "<-->", ComboBox_Waluta.SelectedValue.ToString.Trim) & "</TypKursuWalutyDoVAT>"
+                                    & vbCrLf & "<TypKursuWalutyDoVAT>" & If(CheckBox_Kurs_Reczny.Checked, "&lt;--&gt;", ComboBox_Waluta.SelectedValue.ToString.Trim) & "</TypKursuWalutyDoVAT>"
 
                                 ' When the row flags VAT paid in PLN, a second WalutaDoVAT with
                                 ' PLN follows the one carrying the document currency.
@@ -459,9 +459,8 @@ Public Class Form1
                                     Else
 
                                         ' Each candidate starts at Now, so a BRAK or empty date
-                                        ' still yields a value. Unlike the XML dates above, these
-                                        ' columns are parsed with CDate, not added as day counts
-                                        ' to 1800-12-28.
+                                        ' still yields a value. Like the XML dates above, these
+                                        ' columns are day counts added to 1800-12-28.
                                         Dim _KursDataMakaryna As Date
 
                                         _KursDataMakaryna = Now
@@ -473,7 +472,7 @@ Public Class Form1
                                         If __Data_wystawienia.Trim.ToUpper <> "BRAK" Then
 
                                             If wiersz(__Data_wystawienia) & "" <> "" Then
-                                                _KursDataMakaryna = CDate(wiersz(__Data_wystawienia) & "")
+                                                _KursDataMakaryna = DateAdd(DateInterval.Day, wiersz(__Data_wystawienia), CDate("1800-12-28"))
                                             End If
 
                                         End If
@@ -483,7 +482,7 @@ Public Class Form1
                                             If __Data_sprzedazy.Trim.ToUpper <> "BRAK" Then
 
                                                 If wiersz(__Data_sprzedazy) & "" <> "" Then
-                                                    _KursDataMakary = CDate(wiersz(__Data_sprzedazy) & "")
+                                                    _KursDataMakary = DateAdd(DateInterval.Day, wiersz(__Data_sprzedazy), CDate("1800-12-28"))
                                                 End If
 
                                             End If
@@ -494,7 +493,7 @@ Public Class Form1
                                             If __Data_zakupu.Trim.ToUpper <> "BRAK" Then
 
                                                 If wiersz(__Data_zakupu) & "" <> "" Then
-                                                    _KursDataMakary = CDate(wiersz(__Data_zakupu) & "")
+                                                    _KursDataMakary = DateAdd(DateInterval.Day, wiersz(__Data_zakupu), CDate("1800-12-28"))
                                                 End If
 
                                             End If
@@ -505,7 +504,7 @@ Public Class Form1
                                         If __Data_wplywu.Trim.ToUpper <> "BRAK" Then
 
                                             If wiersz(__Data_wplywu) & "" <> "" Then
-                                                _Dat_Wyst = CDate(wiersz(__Data_wplywu) & "")
+                                                _Dat_Wyst = DateAdd(DateInterval.Day, wiersz(__Data_wplywu), CDate("1800-12-28"))
                                             End If
 
                                         End If
@@ -914,7 +913,7 @@ Public Class Form1
         MyApp_Par_Dodatkowe.AddNew("KursL", "TrN_KursL", "Nagłówek dokumentu", Nothing)
 
         MyApp_Par_Dodatkowe.AddNew("Sposob_rozliczenia", "TrN_ExpoNorm", "Nagłówek dokumentu", Nothing)
-        MyApp_Par_Dodatkowe.AddNew("Sposob_rozliczenia_Mapowanie", "1#krajowa;...#eksport/import;...#Spoza obszaru UE;...#eksport - zwrot VAT;10#dostawa/nabycie wewnątrzwspólnotowa;...#Z obszaru UE;12#dostawa/nabycie wewnątrzunijna trójstrona;...#krajowa - podatnikiem jest nabywca;...#dostawa poza terytorium kraju;...#poza terytorium kraju (stawka NP)", "Nagłówek dokumentu", Nothing)
+        MyApp_Par_Dodatkowe.AddNew("Sposob_rozliczenia_Mapowanie", "10#dostawa/nabycie wewnątrzwspólnotowa;12#dostawa/nabycie wewnątrzunijna trójstrona;1#krajowa;...#eksport/import;...#Spoza obszaru UE;...#eksport - zwrot VAT;...#Z obszaru UE;...#krajowa - podatnikiem jest nabywca;...#dostawa poza terytorium kraju;...#poza terytorium kraju (stawka NP)", "Nagłówek dokumentu", Nothing)
 
         MyApp_Par_Dodatkowe.AddNew("JPK_FA <Tak/Nie>", "Tak", "Nagłówek dokumentu", New String() {"Tak", "Nie"})
 
@@ -1294,7 +1293,7 @@ Public Class Form1
                                     _JPK_.TryGetValue(__JPK_wiersz, __Stare)
 
                                     If __Stare.Trim <> "" And __Stare <> _Identyfikator Then
-                                        _JPK_.Add(__JPK_wiersz, _Identyfikator)
+                                        _JPK_(__JPK_wiersz) = _Identyfikator
                                     End If
 
                                 End If
@@ -1348,8 +1347,8 @@ Public Class Form1
 
                                 _Wartosc = __wiersz5("TrJ_Wartosc") & ""
 
-                                ' New keys take the TraJPK value. Keys already filled by the
-                                ' header loop above are not replaced.
+                                ' New keys take the TraJPK value. A key already filled by the
+                                ' header loop above takes it when the two differ.
                                 If Not _JPK_.ContainsKey(__JPKA_wiersz) Then
                                     _JPK_.Add(__JPKA_wiersz, _Wartosc)
                                 Else
@@ -1359,7 +1358,7 @@ Public Class Form1
                                         _JPK_.TryGetValue(__JPKA_wiersz, __noweA)
 
                                         If __noweA.Trim <> "" And __noweA <> _Wartosc Then
-                                            _JPK_.Add(__JPKA_wiersz, _Wartosc)
+                                            _JPK_(__JPKA_wiersz) = _Wartosc
                                         End If
 
                                     End If

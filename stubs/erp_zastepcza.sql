@@ -81,12 +81,12 @@ INSERT INTO cdn.kntkarty VALUES
  (6, 'SIGMA', '9512345675', 'Sigma', 'Sp. j.', '', 'Ogrodowa 6', '60-001', 'Poznań', 'PL');
 
 -- styczeń 2024: 101 ALFA, 102 BETA (dwie pozycje), 201 GAMMA (zły NIP), 203 ALFA (zakup, EUR)
--- luty 2024: 103 DELTA (DE, EUR, NP), 202 SIGMA (zakup, ZW), 104 OMEGA (bez NIP-u)
+-- luty 2024: 103 DELTA (DE, EUR, NP, dostawa wewnątrzwspólnotowa, JPK WDT i GTU_05), 202 SIGMA (zakup, ZW), 104 OMEGA (bez NIP-u)
 INSERT INTO cdn.tranag VALUES
  (2033, 101, 1, 2033, 2033, 101, 2024, '', 1, 1, 2, '', 81462, 81462, 81476, 'PLN', 'SPRZ', 'Nie', '', 'przelew', 1, 1, 2024, 1, 10),
  (2033, 102, 1, 2033, 2033, 102, 2024, '', 1, 2, 2, '', 81467, 81467, 81481, 'PLN', 'SPRZ', 'Nie', '', 'gotówka', 1, 1, 2024, 1, 15),
  (1521, 201, 1, 1521, 1521, 201, 2024, '', 1, 3, 1, '', 81472, 81470, 81486, 'PLN', 'ZAK', 'Nie', '', 'przelew', 1, 1, 2024, 1, 20),
- (2033, 103, 1, 2033, 2033, 103, 2024, 'A', 2, 4, 2, 'WDT', 81491, 81491, 81505, 'EUR', 'SPRZ', 'Nie', '', 'przelew', 4.3210, 1, 2024, 2, 8),
+ (2033, 103, 1, 2033, 2033, 103, 2024, 'A', 2, 4, 2, 'WDT', 81491, 81491, 81505, 'EUR', 'SPRZ', 'Nie', '', 'przelew', 4.3210, 10, 2024, 2, 8),
  (1521, 202, 1, 1521, 1521, 202, 2024, '', 2, 6, 1, '', 81488, 81486, 81502, 'PLN', 'ZAK', 'Nie', '', 'przelew', 1, 1, 2024, 2, 5),
  (2033, 104, 1, 2033, 2033, 104, 2024, '', 2, 5, 2, 'FP', 81493, 81493, 81493, 'PLN', 'SPRZ', 'Tak', 'FS-100/01/24', 'gotówka', 1, 1, 2024, 2, 10),
  (1521, 203, 1, 1521, 1521, 203, 2024, '', 1, 1, 1, '', 81475, 81474, 81489, 'EUR', 'ZAK', 'Nie', '', 'przelew', 4.3500, 1, 2024, 1, 23);
@@ -112,4 +112,4 @@ INSERT INTO cdn.traelem VALUES
 
 INSERT INTO cdn.trajpk VALUES
  (2033, 1, 101, 1, 'GTU_01'),
- (2033, 1, 103, 1, 'WDT');
+ (2033, 1, 103, 1, 'GTU_05');

@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Eksport przez Form1 (przycisk "Rozpocznij eksport"): plik XML i zapisy w JK_XL_VATdoPliku.
-''' Luty 2024: FS-103/A (DELTA, EUR, NP), FS-104 (OMEGA bez NIP-u, 23%, JPK FP), FZ-202 (SIGMA, zakup, ZW).
+''' Luty 2024: FS-103/A (DELTA, EUR, NP, wewnątrzwspólnotowa, JPK WDT i w TraJPK GTU_05), FS-104 (OMEGA bez NIP-u, 23%, JPK FP), FZ-202 (SIGMA, zakup, ZW).
 ''' </summary>
 Public Class EksportTests
 
@@ -12,9 +12,9 @@ Public Class EksportTests
     <Fact>
     Public Sub Eksport_zapisuje_plik_XML_i_notuje_dokumenty()
         NaWatkuOkien(Sub()
-                         ' Data wpływu i data kursu jako kolumny wiersza (domyślne nie są kolumnami tej bazy).
-                         Dim _Forma As Form1 = Otworz_Form1("Data_wpływu", "TrN_Data3", "DataKur", "DataDok")
-                         Wczytaj(_Forma, _Forma.RB_Nie_Data, #2/1/2024#, #2/29/2024#)
+                         ' Data wpływu jako kolumna wiersza (domyślna nie jest kolumną); DataKur domyślnie BRAK.
+                         Dim _Forma As Form1 = Otworz_Form1("Data_wpływu", "TrN_Data3")
+                         Assert.StartsWith("PaleGreen: ||Wczytano rekordów: 3", Wczytaj(_Forma, _Forma.RB_Nie_Data, #2/1/2024#, #2/29/2024#).Single)
                          Assert.Empty(Kliknij(_Forma.Button_Zapisz))
 
                          Dim _Plik As String = IO.Directory.GetFiles(Katalog).Single
@@ -26,11 +26,16 @@ Public Class EksportTests
                          For Each _Element In {"<NrDokumentu><![CDATA[FS-103/02/24/A]]></NrDokumentu>", "<Rejestr>Sprzedaż</Rejestr>", "<Rejestr>Zakup</Rejestr>",
                                                "<Stawka>0</Stawka>" & vbCrLf & "<Flaga>4</Flaga>", "<Stawka>0</Stawka>" & vbCrLf & "<Flaga>1</Flaga>", "<Stawka>23</Stawka>",
                                                "<Export>0</Export>", "<JPK_kod><![CDATA[FP]]></JPK_kod>", "<Finalny>1</Finalny>", "<RodzajZakupu>4</RodzajZakupu>",
-                                               "<Waluta>EUR</Waluta>" & vbCrLf & "<WalutaDoVAT>EUR</WalutaDoVAT>" & vbCrLf & "<TypKursuWaluty><--></TypKursuWaluty>",
+                                               "<Waluta>EUR</Waluta>" & vbCrLf & "<WalutaDoVAT>EUR</WalutaDoVAT>" & vbCrLf & "<TypKursuWaluty>",
                                                "<KursL>4"}
                              Assert.Contains(_Element, _Xml)
                          Next
                          Assert.Equal(1, _Xml.Split({"<Waluta>"}, StringSplitOptions.None).Length - 1)
+                         Dim _FS103 As XElement = XDocument.Load(_Plik).Root.Elements("Dokument").Single(Function(d) d.Element("NrDokumentu").Value = "FS-103/02/24/A")
+                         Assert.Equal("GTU_05", _FS103.Element("JPK_kod").Value)
+                         Assert.Equal("3", _FS103.Element("Export").Value)
+                         Assert.Equal("<-->", _FS103.Element("TypKursuWaluty").Value)
+                         Assert.Equal(_FS103.Element("DataWys").Value, _FS103.Descendants("DataKur").Single.Value)
                          Assert.EndsWith("Koniec eksportu." & vbCrLf, Tekst_Okna_Statusu())
                          Assert.Equal({"103:1", "104:1", "202:1"}, Zapisy())
 
