@@ -34,7 +34,9 @@ Public Class Form_Parametry
                     _Pole = New TextBox With {.Text = _Wartosc}
                 End If
                 _Pole.Name = _Parametr.Nazwa
-                _Pole.Dock = DockStyle.Fill
+                ' Zakotwiczone, nie Dock = Fill: Mono liczy wysokość przewijania bez pól z Dock = Fill,
+                ' więc ostatni parametr zostawał pod przyciskiem "Zapisz".
+                _Pole.Anchor = AnchorStyles.Top Or AnchorStyles.Left Or AnchorStyles.Right
                 _Pola(_Parametr.Nazwa) = _Pole
                 _Lista.Controls.Add(New Label With {.Text = _Parametr.Nazwa, .AutoSize = True})
                 _Lista.Controls.Add(_Pole)

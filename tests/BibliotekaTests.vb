@@ -28,6 +28,7 @@ Public Class BibliotekaTests
         NaWatkuOkien(Sub()
                          Dim _Forma As Form1 = Otworz_Form1()
                          Dim _Przed As String = ""
+                         Dim _Ostatni_Widoczny As Boolean = False
                          Dim _Zegar As New System.Windows.Forms.Timer With {.Interval = 50}
                          AddHandler _Zegar.Tick, Sub()
                                                      For Each _Okno In Application.OpenForms.OfType(Of Form_Parametry).ToList
@@ -36,6 +37,9 @@ Public Class BibliotekaTests
                                                          _Przed = _Wybor.Text
                                                          _Wybor.SelectedItem = "Tak"
                                                          _Okno.Controls.Find("Waluta", True)(0).Text = "TrN_Waluta.Kod"
+                                                         Dim _Ostatni As Control = _Okno.Controls.Find("DataKur", True)(0)
+                                                         CType(_Ostatni.Parent, ScrollableControl).AutoScrollPosition = New Point(0, 100000)
+                                                         _Ostatni_Widoczny = _Ostatni.Top >= 0 And _Ostatni.Bottom <= _Ostatni.Parent.Height
                                                          _Okno.B_Zapisz.PerformClick()
                                                      Next
                                                  End Sub
@@ -43,6 +47,7 @@ Public Class BibliotekaTests
                          _Forma.TSMI_Parametry.PerformClick()
 
                          Assert.Equal("Nie", _Przed)
+                         Assert.True(_Ostatni_Widoczny)
                          Assert.Equal("TrN_Waluta#Kod", Waluta_Po_Odczytaniu_Parametrow())
                          Assert.Equal("Tak", Rejestr_Odczytaj("Czy jest obsługa kont po stronie XL-a <Tak/Nie>", False))
                      End Sub)
