@@ -1347,8 +1347,8 @@ Public Class Form1
 
                                 _Wartosc = __wiersz5("TrJ_Wartosc") & ""
 
-                                ' New keys take the TraJPK value. A key already filled by the
-                                ' header loop above takes it when the two differ.
+                                ' New keys take the TraJPK value. A key already stored by the
+                                ' header loop above (also with an empty code) takes it when the two differ.
                                 If Not _JPK_.ContainsKey(__JPKA_wiersz) Then
                                     _JPK_.Add(__JPKA_wiersz, _Wartosc)
                                 Else
@@ -1357,7 +1357,7 @@ Public Class Form1
                                         __noweA = ""
                                         _JPK_.TryGetValue(__JPKA_wiersz, __noweA)
 
-                                        If __noweA.Trim <> "" And __noweA <> _Wartosc Then
+                                        If __noweA <> _Wartosc Then
                                             _JPK_(__JPKA_wiersz) = _Wartosc
                                         End If
 

@@ -81,7 +81,7 @@ INSERT INTO cdn.kntkarty VALUES
  (6, 'SIGMA', '9512345675', 'Sigma', 'Sp. j.', '', 'Ogrodowa 6', '60-001', 'Poznań', 'PL');
 
 -- styczeń 2024: 101 ALFA, 102 BETA (dwie pozycje), 201 GAMMA (zły NIP), 203 ALFA (zakup, EUR)
--- luty 2024: 103 DELTA (DE, EUR, NP, dostawa wewnątrzwspólnotowa, JPK WDT i GTU_05), 202 SIGMA (zakup, ZW), 104 OMEGA (bez NIP-u)
+-- luty 2024: 103 DELTA (DE, EUR, NP, dostawa wewnątrzwspólnotowa, JPK WDT i GTU_05), 202 SIGMA (zakup, ZW, w TraJPK MPP), 104 OMEGA (bez NIP-u)
 INSERT INTO cdn.tranag VALUES
  (2033, 101, 1, 2033, 2033, 101, 2024, '', 1, 1, 2, '', 81462, 81462, 81476, 'PLN', 'SPRZ', 'Nie', '', 'przelew', 1, 1, 2024, 1, 10),
  (2033, 102, 1, 2033, 2033, 102, 2024, '', 1, 2, 2, '', 81467, 81467, 81481, 'PLN', 'SPRZ', 'Nie', '', 'gotówka', 1, 1, 2024, 1, 15),
@@ -112,4 +112,5 @@ INSERT INTO cdn.traelem VALUES
 
 INSERT INTO cdn.trajpk VALUES
  (2033, 1, 101, 1, 'GTU_01'),
- (2033, 1, 103, 1, 'GTU_05');
+ (2033, 1, 103, 1, 'GTU_05'),
+ (1521, 1, 202, 1, 'MPP');

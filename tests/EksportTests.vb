@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Eksport przez Form1 (przycisk "Rozpocznij eksport"): plik XML i zapisy w JK_XL_VATdoPliku.
-''' Luty 2024: FS-103/A (DELTA, EUR, NP, wewnątrzwspólnotowa, JPK WDT i w TraJPK GTU_05), FS-104 (OMEGA bez NIP-u, 23%, JPK FP), FZ-202 (SIGMA, zakup, ZW).
+''' Luty 2024: FS-103/A (DELTA, EUR, NP, wewnątrzwspólnotowa, JPK WDT i w TraJPK GTU_05), FS-104 (OMEGA bez NIP-u, 23%, JPK FP), FZ-202 (SIGMA, zakup, ZW, bez JPK w nagłówku, w TraJPK MPP).
 ''' </summary>
 Public Class EksportTests
 
@@ -36,6 +36,7 @@ Public Class EksportTests
                          Assert.Equal("3", _FS103.Element("Export").Value)
                          Assert.Equal("<-->", _FS103.Element("TypKursuWaluty").Value)
                          Assert.Equal(_FS103.Element("DataWys").Value, _FS103.Descendants("DataKur").Single.Value)
+                         Assert.Equal("MPP", XDocument.Load(_Plik).Root.Elements("Dokument").Single(Function(d) d.Element("NrDokumentu").Value.StartsWith("FZ-202")).Element("JPK_kod").Value)
                          Assert.EndsWith("Koniec eksportu." & vbCrLf, Tekst_Okna_Statusu())
                          Assert.Equal({"103:1", "104:1", "202:1"}, Zapisy())
 
