@@ -31,12 +31,13 @@ Public Class EksportTests
                              Assert.Contains(_Element, _Xml)
                          Next
                          Assert.Equal(1, _Xml.Split({"<Waluta>"}, StringSplitOptions.None).Length - 1)
-                         Dim _FS103 As XElement = XDocument.Load(_Plik).Root.Elements("Dokument").Single(Function(d) d.Element("NrDokumentu").Value = "FS-103/02/24/A")
+                         Dim _Dokumenty As XElement() = XDocument.Load(_Plik).Root.Elements("Dokument").ToArray
+                         Dim _FS103 As XElement = _Dokumenty.Single(Function(d) d.Element("NrDokumentu").Value = "FS-103/02/24/A")
                          Assert.Equal("GTU_05", _FS103.Element("JPK_kod").Value)
                          Assert.Equal("3", _FS103.Element("Export").Value)
                          Assert.Equal("<-->", _FS103.Element("TypKursuWaluty").Value)
                          Assert.Equal(_FS103.Element("DataWys").Value, _FS103.Descendants("DataKur").Single.Value)
-                         Assert.Equal("MPP", XDocument.Load(_Plik).Root.Elements("Dokument").Single(Function(d) d.Element("NrDokumentu").Value.StartsWith("FZ-202")).Element("JPK_kod").Value)
+                         Assert.Equal("MPP", _Dokumenty.Single(Function(d) d.Element("NrDokumentu").Value.StartsWith("FZ-202")).Element("JPK_kod").Value)
                          Assert.EndsWith("Koniec eksportu." & vbCrLf, Tekst_Okna_Statusu())
                          Assert.Equal({"103:1", "104:1", "202:1"}, Zapisy())
 
