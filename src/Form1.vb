@@ -62,7 +62,8 @@ Public Class Form1
 
     ''' <summary>
     ''' Writes _DataTable to one XML file: a Dokument per TrN_GIDNumer with its header elements, and
-    ''' a Pozycja per row. It relies on _DataTable and _JPK_ from the last Button_WczytajDane_Click.
+    ''' a Pozycja per row with TrE_Pozycja = 1. It relies on _DataTable and _JPK_ from the last
+    ''' Button_WczytajDane_Click.
     ''' </summary>
     Public Sub Generuj_Plik()
 
@@ -596,10 +597,13 @@ Public Class Form1
 
                     End If
 
+                    ' The load joins every element of the document, so each VAT row comes once
+                    ' per element. As in the grid, only the copy with TrE_Pozycja = 1 becomes a
+                    ' Pozycja, including when it is the row that opened the document.
+                    If wiersz("TrE_Pozycja") <> 1 Then Continue For
+
                     Dim ss2 As String
 
-                    ' Every row of _DataTable becomes one Pozycja, including the row that opened
-                    ' the document.
                     ss2 = "" _
                     & vbCrLf & "<Pozycja>"
 
