@@ -36,10 +36,17 @@ Public Module Module_JK_Tabele
     End Function
 
     ''' <summary>
-    ''' Wykonuje polecenie; zwraca liczbę zmienionych wierszy.
+    ''' Wykonuje polecenie; zwraca liczbę zmienionych wierszy. _Wartosci trafiają do parametrów @p0, @p1, ...
     ''' </summary>
-    Public Function Tabela_WykonajPolecenie(ByVal _Sql As String, ByVal _Pokaz_Blad As Boolean, ByVal _Nr_Polaczenia As Integer) As Integer
+    Public Function Tabela_WykonajPolecenie(ByVal _Sql As String, ByVal _Pokaz_Blad As Boolean, ByVal _Nr_Polaczenia As Integer,
+                                            ByVal ParamArray _Wartosci() As Object) As Integer
         Using _Polecenie As DbCommand = Polecenie(_Sql)
+            For i As Integer = 0 To _Wartosci.Length - 1
+                Dim _Parametr As DbParameter = _Polecenie.CreateParameter()
+                _Parametr.ParameterName = "@p" & i
+                _Parametr.Value = _Wartosci(i)
+                _Polecenie.Parameters.Add(_Parametr)
+            Next
             Return _Polecenie.ExecuteNonQuery()
         End Using
     End Function

@@ -85,6 +85,9 @@ Public Class Form1
             Dim Dok As Integer
             Dok = 0
 
+            Dim Dok_Blad As Integer
+            Dok_Blad = 0
+
             Dim _IdentifikatorPozycji As String
             _IdentifikatorPozycji = ""
 
@@ -835,6 +838,21 @@ Public Class Form1
                         Form_Status_Dodaj_Opis("#CBłąd generowania zapisu VAT! " & vbCrLf & ex.Message & vbCrLf & ex.InnerException.Message, False, "")
                     Else
                         Form_Status_Dodaj_Opis("#CBłąd generowania zapisu VAT! " & vbCrLf & ex.Message, False, "")
+                    End If
+
+                    ' A header that failed is written as far as it was built, with its Pozycje
+                    ' opened, so the file stays well-formed. The document's export record is
+                    ' taken back once, so the not-exported filters offer it again.
+                    If ss <> "" Then
+                        Myfile.Write(ss & vbCrLf & "<Pozycje>")
+                        Myfile.Flush()
+                        ss = ""
+                    End If
+
+                    If Dok_Blad <> Dok Then
+                        Dok_Blad = Dok
+                        Tabela_WykonajPolecenie("update JK_XL_VATdoPliku set JK_XL_VATdoPliku_ILE = JK_XL_VATdoPliku_ILE - 1 where JK_XL_VATdoPliku_TraNagID = @p0; " _
+                                                & "delete from JK_XL_VATdoPliku where JK_XL_VATdoPliku_TraNagID = @p0 and JK_XL_VATdoPliku_ILE = 0", False, 0, Dok)
                     End If
                 End Try
 

@@ -49,6 +49,17 @@ Public Class EksportTests
                          Assert.Equal({"103:2", "104:2", "202:2"}, Zapisy())
                          Assert.Contains(IO.Directory.GetFiles(Katalog), Function(p) IO.Path.GetFileName(p).StartsWith("JK_XL_VATdoPliku_Stare_za_okres_20240201_do_20240229_"))
                          Assert.False(_Forma.Button_Zapisz.Enabled)
+
+                         ' Styczeń na parametrach domyślnych: Data_wpływu nie jest kolumną, więc nagłówek FZ-203 (zakup) się
+                         ' nie składa; plik zostaje poprawny, a FZ-203 nie jest zapisany jako wysłany. FS-102 ma dwie pozycje
+                         ' towarowe i jeden wiersz VAT, więc jedną Pozycję.
+                         _Forma = Otworz_Form1()
+                         Wczytaj(_Forma, _Forma.RB_Nie_Data, #1/1/2024#, #1/31/2024#)
+                         Kliknij(_Forma.Button_Zapisz)
+                         Assert.Contains("Błąd generowania zapisu VAT!", Tekst_Okna_Statusu())
+                         Assert.Equal({"101:1", "102:1"}, Zapisy())
+                         _Dokumenty = XDocument.Load(IO.Directory.GetFiles(Katalog).Single).Root.Elements("Dokument").ToArray
+                         Assert.Single(_Dokumenty.Single(Function(d) d.Element("NrDokumentu").Value = "FS-102/01/24").Descendants("Pozycja"))
                      End Sub)
     End Sub
 
