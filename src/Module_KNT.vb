@@ -186,13 +186,13 @@ Module Module_KNT
             pom_XML += "<Finalny>" & 1 & "</Finalny>"
         End If
 
-        pom_XML += "<Nazwa1>" & pom_tab_TraNag_row("Nazwa1") & "</Nazwa1>"
-        pom_XML += "<Nazwa2>" & pom_tab_TraNag_row("Nazwa2") & "</Nazwa2>"
-        pom_XML += "<Nazwa3>" & pom_tab_TraNag_row("Nazwa3") & "</Nazwa3>"
+        pom_XML += "<Nazwa1><![CDATA[" & pom_tab_TraNag_row("Nazwa1") & "]]></Nazwa1>"
+        pom_XML += "<Nazwa2><![CDATA[" & pom_tab_TraNag_row("Nazwa2") & "]]></Nazwa2>"
+        pom_XML += "<Nazwa3><![CDATA[" & pom_tab_TraNag_row("Nazwa3") & "]]></Nazwa3>"
         ' Adres opens here and is closed only after Kraj.
-        pom_XML += "<Adres><Ulica>" & pom_tab_TraNag_row("Ulica") & "</Ulica>"
+        pom_XML += "<Adres><Ulica><![CDATA[" & pom_tab_TraNag_row("Ulica") & "]]></Ulica>"
         pom_XML += "<KodPocztowyZKreska>" & pom_tab_TraNag_row("KodP") & "</KodPocztowyZKreska>"
-        pom_XML += "<Miasto>" & pom_tab_TraNag_row("Miasto") & "</Miasto>"
+        pom_XML += "<Miasto><![CDATA[" & pom_tab_TraNag_row("Miasto") & "]]></Miasto>"
         pom_XML += "<Kraj>" & pom_tab_TraNag_row("Kraj") & "</Kraj>" & "</Adres>"
 
         Return pom_XML
