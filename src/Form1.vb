@@ -997,6 +997,7 @@ Public Class Form1
         _sql = ""
 
         _sql = reader.ReadToEnd()
+        reader.Close()
 
         Dim _s As String
         _s = ""
@@ -1021,6 +1022,7 @@ Public Class Form1
             reader = New StreamReader(JK_LastChar(My.Application.Info.DirectoryPath, "\") & "sql2.txt")
 
             _sql = reader.ReadToEnd()
+            reader.Close()
 
             Tabela_WykonajPolecenie(_sql, False, 0)
 
@@ -1036,6 +1038,7 @@ Public Class Form1
             reader = New StreamReader(JK_LastChar(My.Application.Info.DirectoryPath, "\") & "sql3.txt")
 
             _sql = reader.ReadToEnd()
+            reader.Close()
 
             Tabela_WykonajPolecenie(_sql, False, 0)
 
