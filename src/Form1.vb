@@ -73,15 +73,6 @@ Public Class Form1
 
             Form_Status_Dodaj_Opis(IIf(_Czy_Wersja_Demo, "#C", "") & "Liczba dokumentów do przeniesienia: " & _DataTable.Rows.Count & IIf(_Czy_Wersja_Demo, " - wersja DEMO przenosi max 5 dokumentów.", ""), False, "")
 
-            Dim NazwaPliku As String
-            NazwaPliku = ""
-
-            Dim NazwaPliku_XML As String
-            NazwaPliku_XML = ""
-
-            Dim _Flaga_Wyslac As Boolean
-            _Flaga_Wyslac = False
-
             Dim Dok As Integer
             Dok = 0
 
@@ -97,7 +88,7 @@ Public Class Form1
             ' within the same second adds to the existing file.
             Dim Myfile As TextWriter = New StreamWriter((JK_LastChar(Rejestr_Odczytaj("Katalog plików na dysku", False).ToString.Trim, "\") & "JK_XL_VATdoPliku_" _
                                                           & IIf(RB_Nie.Checked, "Nowe", IIf(RB_Nie_Data.Checked, "Nowe_za_okres_" & Format(DTP_Od.Value, "yyyyMMdd") & "_do_" & Format(DTP_Do.Value, "yyyyMMdd"), "Stare_za_okres_" & Format(DTP_Od.Value, "yyyyMMdd") & "_do_" & Format(DTP_Do.Value, "yyyyMMdd"))) _
-                                                          & "_Data_generowania_" & Format(Now, "yyyyMMdd_HHmmss") & ".xml").ToString, True)
+                                                          & "_Data_generowania_" & Format(Now, "yyyyMMdd_HHmmss") & ".xml"), True)
 
             Dim ss As String
 
@@ -1089,11 +1080,8 @@ Public Class Form1
                 Dim __Sort As String
                 __Sort = "Akronim,Dokument"
 
-                Dim Sort As String
-                Sort = __Sortowanie
-
                 ' An unknown sort setting keeps the default Akronim,Dokument.
-                Select Case Sort
+                Select Case __Sortowanie
                     Case "KNT+DOK"
                         __Sort = "Akronim,Dokument"
 
@@ -1243,10 +1231,7 @@ Public Class Form1
 
                                     If (_DataTable.Rows(i)("Nip") & "").ToString.Trim <> "" Then
 
-                                        Dim NIP As Object
-                                        NIP = JK_NIP.JK_Sprawdz_NIP(_DataTable.Rows(i)("Nip"))
-
-                                        If NIP = False Then
+                                        If JK_NIP.JK_Sprawdz_NIP(_DataTable.Rows(i)("Nip")) = False Then
 
                                             Form_Status_Dodaj_Opis("#CBłędny numer NIP: " & _DataTable.Rows(i)("Nip") & " , dokument: " & _DataTable.Rows(i)("Dokument") & " NIE zostanie wyeksportowany!", False, "")
                                             Flaga_BLAD = True

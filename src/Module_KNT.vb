@@ -16,7 +16,7 @@ Module Module_KNT
     ''' value means short names come from Akronim. Read once at module start;
     ''' Odczytaj_Parametry_Kolumn does not refresh it.
     ''' </summary>
-    Public __dodawac_KNT_po_NIP As Boolean = IIf(Rejestr_Odczytaj("Dodawac KNT po NIP-ie czy po Akronimie", Nothing).ToString.Trim.ToUpper = "NIP-IE", True, False)
+    Public __dodawac_KNT_po_NIP As Boolean = Rejestr_Odczytaj("Dodawac KNT po NIP-ie czy po Akronimie", Nothing).ToString.Trim.ToUpper = "NIP-IE"
 
     ''' <summary>
     ''' Every column setting below has each "." replaced by "#" as it is read.
@@ -178,7 +178,7 @@ Module Module_KNT
         If Kontrahent <> "" Then
             ' IIf evaluates both branches, so the Akronim column is read even when the tax number
             ' is used as the short name; the row must carry that column either way.
-            pom_XML += "<Akronim>" & IIf(__dodawac_KNT_po_NIP = True, Kontrahent, pom_tab_TraNag_row("Akronim")) & "</Akronim>"
+            pom_XML += "<Akronim>" & IIf(__dodawac_KNT_po_NIP, Kontrahent, pom_tab_TraNag_row("Akronim")) & "</Akronim>"
             pom_XML += "<NipE>" & Kontrahent & "</NipE>"
             pom_XML += "<Finalny>" & 0 & "</Finalny>"
         Else
