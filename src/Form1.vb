@@ -79,8 +79,8 @@ Public Class Form1
             Dim Dok_Blad As Integer
             Dok_Blad = 0
 
-            Dim _IdentifikatorPozycji As String
-            _IdentifikatorPozycji = ""
+            Dim _Kod_JPK As String
+            _Kod_JPK = ""
 
             ' The file name is the folder setting, then Nowe, Nowe_za_okres_<from>_do_<to> or
             ' Stare_za_okres_<from>_do_<to>, then _Data_generowania_yyyyMMdd_HHmmss.xml. The
@@ -144,11 +144,11 @@ Public Class Form1
                         ' exported and not-exported filters.
                         If Tabela_WykonajPolecenie("update JK_XL_VATdoPliku set JK_XL_VATdoPliku_ILE = JK_XL_VATdoPliku_ILE +1, JK_XL_VATdoPliku_OPIS = N'" & Replace(Form_Status_Ostatni_Komunikat, "'", "''") & "'" & " where JK_XL_VATdoPliku_TraNagID = " & Dok, False, 0) = 0 Then
 
-                            Dim _IDPola As String
-                            _IDPola = Dok & ",1,getdate(),N'" & Replace(Form_Status_Ostatni_Komunikat, "'", "''") & "'"
+                            Dim _Wartosci As String
+                            _Wartosci = Dok & ",1,getdate(),N'" & Replace(Form_Status_Ostatni_Komunikat, "'", "''") & "'"
 
                             Tabela_Insert("JK_XL_VATdoPliku", "JK_XL_VATdoPliku_TraNagID, JK_XL_VATdoPliku_ILE, JK_XL_VATdoPliku_DATA, JK_XL_VATdoPliku_OPIS", _
-                                      _IDPola, "JK_XL_VATdoPliku_ID", "JK_XL_VATdoPliku_ID", False, 0)
+                                      _Wartosci, "JK_XL_VATdoPliku_ID", "JK_XL_VATdoPliku_ID", False, 0)
                         End If
 
                         ss = ss & "" _
@@ -164,10 +164,10 @@ Public Class Form1
                         ' under this document's key.
                         If _JPK_.ContainsKey(wiersz("TrN_GIDTyp") & "^" & wiersz("TrN_GIDNumer") & "^" & wiersz("TrN_GIDFirma")) Then
 
-                            _JPK_.TryGetValue(wiersz("TrN_GIDTyp") & "^" & wiersz("TrN_GIDNumer") & "^" & wiersz("TrN_GIDFirma"), _IdentifikatorPozycji)
+                            _JPK_.TryGetValue(wiersz("TrN_GIDTyp") & "^" & wiersz("TrN_GIDNumer") & "^" & wiersz("TrN_GIDFirma"), _Kod_JPK)
 
                             ss = ss & "" _
-                                & vbCrLf & "<JPK_kod><![CDATA[" & _IdentifikatorPozycji & "]]></JPK_kod>"
+                                & vbCrLf & "<JPK_kod><![CDATA[" & _Kod_JPK & "]]></JPK_kod>"
 
                         End If
 
@@ -187,58 +187,58 @@ Public Class Form1
 
                         End If
 
-                        Dim __Nipy As String
-                        __Nipy = wiersz!Nip
+                        Dim __Nip As String
+                        __Nip = wiersz!Nip
 
-                        Dim ____pozycja As String
-                        ____pozycja = ""
+                        Dim __Podmiot_XML As String
+                        __Podmiot_XML = ""
 
                         ' Finalny is 1 only for an empty NIP. With a NIP and __dodawac_KNT_po_NIP
                         ' set, the Akronim element carries the NIP.
-                        If __Nipy <> "" Then
+                        If __Nip <> "" Then
 
-                            ____pozycja = ____pozycja & "" _
-                            & "<Akronim>" & IIf(__dodawac_KNT_po_NIP, __Nipy, wiersz.Item("Akronim")) & "</Akronim>"
+                            __Podmiot_XML = __Podmiot_XML & "" _
+                            & "<Akronim>" & IIf(__dodawac_KNT_po_NIP, __Nip, wiersz.Item("Akronim")) & "</Akronim>"
 
-                            ____pozycja = ____pozycja & "" _
-                            & "<NipE>" & __Nipy & "</NipE>"
+                            __Podmiot_XML = __Podmiot_XML & "" _
+                            & "<NipE>" & __Nip & "</NipE>"
 
-                            ____pozycja = ____pozycja & "" _
+                            __Podmiot_XML = __Podmiot_XML & "" _
                             & "<Finalny>" & 0 & "</Finalny>"
 
                         Else
 
-                            ____pozycja = ____pozycja & "" _
+                            __Podmiot_XML = __Podmiot_XML & "" _
                             & "<Akronim>" & wiersz.Item("Akronim") & "</Akronim>"
 
-                            ____pozycja = ____pozycja & "" _
+                            __Podmiot_XML = __Podmiot_XML & "" _
                             & "<Finalny>" & 1 & "</Finalny>"
 
                         End If
 
-                        ____pozycja = ____pozycja & "" _
+                        __Podmiot_XML = __Podmiot_XML & "" _
                             & "<Nazwa1><![CDATA[" & wiersz.Item("Nazwa1") & "]]></Nazwa1>"
 
-                        ____pozycja = ____pozycja & "" _
+                        __Podmiot_XML = __Podmiot_XML & "" _
                             & "<Nazwa2><![CDATA[" & wiersz.Item("Nazwa2") & "]]></Nazwa2>"
 
-                        ____pozycja = ____pozycja & "" _
+                        __Podmiot_XML = __Podmiot_XML & "" _
                             & "<Nazwa3><![CDATA[" & wiersz.Item("Nazwa3") & "]]></Nazwa3>"
 
-                        ____pozycja = ____pozycja & "" _
+                        __Podmiot_XML = __Podmiot_XML & "" _
                             & "<Adres><Ulica><![CDATA[" & wiersz.Item("Ulica") & "]]></Ulica>"
 
-                        ____pozycja = ____pozycja & "" _
+                        __Podmiot_XML = __Podmiot_XML & "" _
                            & "<KodPocztowyZKreska>" & wiersz.Item("KodP") & "</KodPocztowyZKreska>"
 
-                        ____pozycja = ____pozycja & "" _
+                        __Podmiot_XML = __Podmiot_XML & "" _
                            & "<Miasto><![CDATA[" & wiersz.Item("Miasto") & "]]></Miasto>"
 
-                        ____pozycja = ____pozycja & "" _
+                        __Podmiot_XML = __Podmiot_XML & "" _
                            & "<Kraj><![CDATA[" & wiersz.Item("Kraj") & "]]></Kraj></Adres>"
 
                         ss = ss & "" _
-                            & vbCrLf & "<Podmiot>" & ____pozycja & "</Podmiot>"
+                            & vbCrLf & "<Podmiot>" & __Podmiot_XML & "</Podmiot>"
 
                         ss = ss & "" _
                             & vbCrLf & "<NipE>" & wiersz.Item("Nip") & "</NipE>"
@@ -456,18 +456,18 @@ Public Class Form1
                                         ' Each candidate starts at Now, so a BRAK or empty date
                                         ' still yields a value. Like the XML dates above, these
                                         ' columns are day counts added to 1800-12-28.
-                                        Dim _KursDataMakaryna As Date
+                                        Dim _KursData_Wystawienia As Date
 
-                                        _KursDataMakaryna = Now
-                                        Dim _KursDataMakary As Date
-                                        _KursDataMakary = Now
-                                        Dim _Dat_Wyst As Date
-                                        _Dat_Wyst = Now
+                                        _KursData_Wystawienia = Now
+                                        Dim _KursData_Operacji As Date
+                                        _KursData_Operacji = Now
+                                        Dim _KursData_Wplywu As Date
+                                        _KursData_Wplywu = Now
 
                                         If __Data_wystawienia.Trim.ToUpper <> "BRAK" Then
 
                                             If wiersz(__Data_wystawienia) & "" <> "" Then
-                                                _KursDataMakaryna = DateAdd(DateInterval.Day, wiersz(__Data_wystawienia), CDate("1800-12-28"))
+                                                _KursData_Wystawienia = DateAdd(DateInterval.Day, wiersz(__Data_wystawienia), CDate("1800-12-28"))
                                             End If
 
                                         End If
@@ -477,7 +477,7 @@ Public Class Form1
                                             If __Data_sprzedazy.Trim.ToUpper <> "BRAK" Then
 
                                                 If wiersz(__Data_sprzedazy) & "" <> "" Then
-                                                    _KursDataMakary = DateAdd(DateInterval.Day, wiersz(__Data_sprzedazy), CDate("1800-12-28"))
+                                                    _KursData_Operacji = DateAdd(DateInterval.Day, wiersz(__Data_sprzedazy), CDate("1800-12-28"))
                                                 End If
 
                                             End If
@@ -488,7 +488,7 @@ Public Class Form1
                                             If __Data_zakupu.Trim.ToUpper <> "BRAK" Then
 
                                                 If wiersz(__Data_zakupu) & "" <> "" Then
-                                                    _KursDataMakary = DateAdd(DateInterval.Day, wiersz(__Data_zakupu), CDate("1800-12-28"))
+                                                    _KursData_Operacji = DateAdd(DateInterval.Day, wiersz(__Data_zakupu), CDate("1800-12-28"))
                                                 End If
 
                                             End If
@@ -499,13 +499,13 @@ Public Class Form1
                                         If __Data_wplywu.Trim.ToUpper <> "BRAK" Then
 
                                             If wiersz(__Data_wplywu) & "" <> "" Then
-                                                _Dat_Wyst = DateAdd(DateInterval.Day, wiersz(__Data_wplywu), CDate("1800-12-28"))
+                                                _KursData_Wplywu = DateAdd(DateInterval.Day, wiersz(__Data_wplywu), CDate("1800-12-28"))
                                             End If
 
                                         End If
 
                                         ss = ss & "" _
-                                            & vbCrLf & "<DataKur>" & JK_MIN(_KursDataMakaryna, JK_MIN(_KursDataMakary, _Dat_Wyst)) & "</DataKur>"
+                                            & vbCrLf & "<DataKur>" & JK_MIN(_KursData_Wystawienia, JK_MIN(_KursData_Operacji, _KursData_Wplywu)) & "</DataKur>"
 
                                     End If
 
@@ -1002,13 +1002,13 @@ Public Class Form1
 
         Tabela_WykonajPolecenie(_s, False, 0)
 
-        Dim _DataTable As DataTable
+        Dim _Widok As DataTable
 
-        _DataTable = Tabela_Select("*", "sysobjects", "name = 'JK_XL_VATdoPliku_View' AND type in (N'V')", "", False, 0)
+        _Widok = Tabela_Select("*", "sysobjects", "name = 'JK_XL_VATdoPliku_View' AND type in (N'V')", "", False, 0)
 
 
         ' Runs only when the view is missing, and unwrapped, unlike sql.txt.
-        If _DataTable.Rows.Count = 0 Then
+        If _Widok.Rows.Count = 0 Then
 
             reader = New StreamReader(JK_LastChar(My.Application.Info.DirectoryPath, "\") & "sql2.txt")
 
@@ -1020,11 +1020,11 @@ Public Class Form1
         End If
 
 
-        Dim _DataTable2 As DataTable
+        Dim _Widok2 As DataTable
 
-        _DataTable2 = Tabela_Select("*", "sysobjects", "name = 'JK_XL_VATdoPliku_View2' AND type in (N'V')", "", False, 0)
+        _Widok2 = Tabela_Select("*", "sysobjects", "name = 'JK_XL_VATdoPliku_View2' AND type in (N'V')", "", False, 0)
 
-        If _DataTable2.Rows.Count = 0 Then
+        If _Widok2.Rows.Count = 0 Then
 
             reader = New StreamReader(JK_LastChar(My.Application.Info.DirectoryPath, "\") & "sql3.txt")
 
@@ -1132,8 +1132,8 @@ Public Class Form1
 
                     End If
 
-                    Dim x As String
-                    x = ""
+                    Dim _Warunek_Kont As String
+                    _Warunek_Kont = ""
 
                     If Czy_jest_obsluga_kont Then
                         If Rejestr_Odczytaj("Warunek dla Kont", False).ToString.Trim <> "" Then
@@ -1143,10 +1143,10 @@ Public Class Form1
                             For Each item As String In items
                                 ' Builds one prefix test per account: 700,701 gives konto like
                                 ' '700%' or konto like '701%'. Mid removes the leading "or".
-                                x += "or konto like '" & Replace(item, "'", "''") & "%' "
+                                _Warunek_Kont += "or konto like '" & Replace(item, "'", "''") & "%' "
                             Next
 
-                            x = Mid(x, 3)
+                            _Warunek_Kont = Mid(_Warunek_Kont, 3)
 
                         End If
                     End If
@@ -1194,8 +1194,8 @@ Public Class Form1
 
                     End If
 
-                    If x.Trim <> "" Then
-                        SqlWhere = SqlWhere & " and (" & x & ")"
+                    If _Warunek_Kont.Trim <> "" Then
+                        SqlWhere = SqlWhere & " and (" & _Warunek_Kont & ")"
                     End If
 
                     If Not Czy_jest_obsluga_kont Then
@@ -1275,35 +1275,35 @@ Public Class Form1
                     If _DataTable.Rows.Count > 0 Then
 
 
-                        Dim __JPK_wiersz As String
-                        __JPK_wiersz = ""
+                        Dim __JPK_klucz As String
+                        __JPK_klucz = ""
 
-                        Dim _Identyfikator As String
-                        _Identyfikator = ""
+                        Dim _Kod_JPK As String
+                        _Kod_JPK = ""
 
 
                         For Each __wiersz As DataRow In _DataTable.Rows
 
                             ' Same key format as the lookup in Generuj_Plik:
                             ' GIDTyp^GIDNumer^GIDFirma, for example 2033^15^1.
-                            __JPK_wiersz = __wiersz("TrN_GIDTyp") & "^" & __wiersz("TrN_GIDNumer") & "^" & __wiersz("TrN_GIDFirma")
+                            __JPK_klucz = __wiersz("TrN_GIDTyp") & "^" & __wiersz("TrN_GIDNumer") & "^" & __wiersz("TrN_GIDFirma")
 
-                            _Identyfikator = __wiersz("TrN_DokTypJPK") & ""
+                            _Kod_JPK = __wiersz("TrN_DokTypJPK") & ""
 
                             ' Every row of one document produces the same key, so only the first
                             ' row's TrN_DokTypJPK is stored.
-                            If Not _JPK_.ContainsKey(__JPK_wiersz) Then
-                                _JPK_.Add(__JPK_wiersz, _Identyfikator)
+                            If Not _JPK_.ContainsKey(__JPK_klucz) Then
+                                _JPK_.Add(__JPK_klucz, _Kod_JPK)
                             Else
-                                If _JPK_.ContainsKey(__JPK_wiersz) Then
+                                If _JPK_.ContainsKey(__JPK_klucz) Then
 
                                     Dim __Stare As String
                                     __Stare = ""
 
-                                    _JPK_.TryGetValue(__JPK_wiersz, __Stare)
+                                    _JPK_.TryGetValue(__JPK_klucz, __Stare)
 
-                                    If __Stare.Trim <> "" And __Stare <> _Identyfikator Then
-                                        _JPK_(__JPK_wiersz) = _Identyfikator
+                                    If __Stare.Trim <> "" And __Stare <> _Kod_JPK Then
+                                        _JPK_(__JPK_klucz) = _Kod_JPK
                                     End If
 
                                 End If
@@ -1315,8 +1315,8 @@ Public Class Form1
 
                     If _DataTable.Rows.Count > 0 Then
 
-                        Dim __JPKA_wiersz As String
-                        __JPKA_wiersz = ""
+                        Dim __JPKA_klucz As String
+                        __JPKA_klucz = ""
 
                         Dim _Wartosc As String
                         _Wartosc = ""
@@ -1345,30 +1345,30 @@ Public Class Form1
                         JPKA = Tabela_Select("TrJ_TrNTyp, TrJ_TrNFirma, TrJ_TrNNumer, TrJ_TrNLp, TrJ_Wartosc", "CDN.TraJPK", __SelectJPKA, "", False, 0)
 
 
-                        For Each __wiersz4 As DataRow In _DataTable.Rows
+                        For Each __wiersz As DataRow In _DataTable.Rows
 
-                            Dim __noweA As String
+                            Dim __StareA As String
 
                             ' This narrows the range hits to this document's type and number.
                             ' Firma is not compared here, although it is part of the key.
-                            For Each __wiersz5 As DataRow In JPKA.Select("(TrJ_TrNTyp = " & __wiersz4("TrN_GIDTyp") & ") AND (TrJ_TrNNumer = " & __wiersz4("TrN_GIDNumer") & ") ")
+                            For Each __wiersz_JPK As DataRow In JPKA.Select("(TrJ_TrNTyp = " & __wiersz("TrN_GIDTyp") & ") AND (TrJ_TrNNumer = " & __wiersz("TrN_GIDNumer") & ") ")
 
-                                __JPKA_wiersz = __wiersz5("TrJ_TrNTyp") & "^" & __wiersz5("TrJ_TrNNumer") & "^" & __wiersz5("TrJ_TrNFirma")
+                                __JPKA_klucz = __wiersz_JPK("TrJ_TrNTyp") & "^" & __wiersz_JPK("TrJ_TrNNumer") & "^" & __wiersz_JPK("TrJ_TrNFirma")
 
-                                _Wartosc = __wiersz5("TrJ_Wartosc") & ""
+                                _Wartosc = __wiersz_JPK("TrJ_Wartosc") & ""
 
                                 ' New keys take the TraJPK value. A key already stored by the
                                 ' header loop above (also with an empty code) takes it when the two differ.
-                                If Not _JPK_.ContainsKey(__JPKA_wiersz) Then
-                                    _JPK_.Add(__JPKA_wiersz, _Wartosc)
+                                If Not _JPK_.ContainsKey(__JPKA_klucz) Then
+                                    _JPK_.Add(__JPKA_klucz, _Wartosc)
                                 Else
-                                    If _JPK_.ContainsKey(__JPKA_wiersz) Then
+                                    If _JPK_.ContainsKey(__JPKA_klucz) Then
 
-                                        __noweA = ""
-                                        _JPK_.TryGetValue(__JPKA_wiersz, __noweA)
+                                        __StareA = ""
+                                        _JPK_.TryGetValue(__JPKA_klucz, __StareA)
 
-                                        If __noweA <> _Wartosc Then
-                                            _JPK_(__JPKA_wiersz) = _Wartosc
+                                        If __StareA <> _Wartosc Then
+                                            _JPK_(__JPKA_klucz) = _Wartosc
                                         End If
 
                                     End If
@@ -1406,28 +1406,28 @@ Public Class Form1
                         Dim c As Integer
                         c = 0
 
-                        Dim CNT2 As Integer
-                        CNT2 = 0
+                        Dim CNT As Integer
+                        CNT = 0
 
-                        Dim lista2 As New List(Of String)
+                        Dim _paczka As New List(Of String)
 
                         ' Sends NIPs to the register in batches of 20, with the remainder at the
                         ' end: 45 NIPs go as 20, 20 and 5.
                         Do While c < _lista.Count
-                            CNT2 = CNT2 + 1
-                            lista2.Add(_lista(c))
+                            CNT = CNT + 1
+                            _paczka.Add(_lista(c))
                             c = c + 1
 
-                            If CNT2 >= 20 Then
-                                Pobierz_Dane_GUS(lista2)
-                                CNT2 = 0
-                                lista2 = New List(Of String)
+                            If CNT >= 20 Then
+                                Pobierz_Dane_GUS(_paczka)
+                                CNT = 0
+                                _paczka = New List(Of String)
                             End If
 
                         Loop
 
-                        If lista2.Count > 0 Then
-                            Pobierz_Dane_GUS(lista2)
+                        If _paczka.Count > 0 Then
+                            Pobierz_Dane_GUS(_paczka)
                         End If
 
                     End If
@@ -1489,18 +1489,18 @@ Public Class Form1
         Dim Lista As List(Of Podmiot)
         Lista = JK_GUS_PobierzDaneWielePodstawowe(_pNipy.ToArray, ParWyszukiwaniaWiele.WgNumeruNIP, Me)
 
-        For Each __lista In Lista
+        For Each __podmiot In Lista
 
             For Each wiersz As DataRow In _DataTable.Rows
-                If (wiersz("Nip") & "").ToString.Trim = __lista.Nip Then
-                    wiersz("Nazwa1") = __lista.Nazwa1
-                    wiersz("Nazwa2") = __lista.Nazwa2
-                    wiersz("Nazwa3") = __lista.Nazwa3
-                    wiersz("Miasto") = __lista.Adres.Miasto
-                    wiersz("KodP") = __lista.Adres.KodPocztowy
-                    wiersz("Ulica") = __lista.Adres.Ulica
-                    __lista.Adres.NrDomu = ""
-                    __lista.Adres.NrLokalu = ""
+                If (wiersz("Nip") & "").ToString.Trim = __podmiot.Nip Then
+                    wiersz("Nazwa1") = __podmiot.Nazwa1
+                    wiersz("Nazwa2") = __podmiot.Nazwa2
+                    wiersz("Nazwa3") = __podmiot.Nazwa3
+                    wiersz("Miasto") = __podmiot.Adres.Miasto
+                    wiersz("KodP") = __podmiot.Adres.KodPocztowy
+                    wiersz("Ulica") = __podmiot.Adres.Ulica
+                    __podmiot.Adres.NrDomu = ""
+                    __podmiot.Adres.NrLokalu = ""
                 End If
             Next
 
