@@ -875,7 +875,7 @@ Public Class Form1
 
     Private Sub Button_Zapisz_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_Zapisz.Click
 
-        Zapisz_XLS()
+        Zapisz_XML()
 
     End Sub
 
@@ -1037,7 +1037,7 @@ Public Class Form1
 
     End Sub
 
-    Private Sub Zapisz_XLS()
+    Private Sub Zapisz_XML()
 
         Generuj_Plik()
         ' Disabled after export, so the same load is not written twice without reloading.
