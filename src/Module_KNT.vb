@@ -76,8 +76,8 @@ Module Module_KNT
     ''' <summary>
     ''' Kept raw, without dot replacement; it is split on ";" and "#" in Odczytaj_Parametry_Kolumn.
     ''' </summary>
-    Public __Sposob_rozliczenia_Mapowanie0 As String = Rejestr_Odczytaj("Sposob_rozliczenia_Mapowanie", Nothing).ToString
-    Public __Sposob_rozliczenia_Mapowanie1() As String
+    Public __Sposob_rozliczenia_Mapowanie_Tekst As String = Rejestr_Odczytaj("Sposob_rozliczenia_Mapowanie", Nothing).ToString
+    Public __Sposob_rozliczenia_Mapowanie_Wpisy() As String
     Public __Sposob_rozliczenia_Mapowanie As New ArrayList
 
     Public __KursL As String = Rejestr_Odczytaj("KursL", Nothing).ToString.Replace(".", "#")
@@ -136,18 +136,18 @@ Module Module_KNT
         __Forma_Platnosci = Rejestr_Odczytaj("Forma_Platnosci", Nothing).ToString.Replace(".", "#")
 
         __Sposob_rozliczenia = Rejestr_Odczytaj("Sposob_rozliczenia", Nothing).ToString.Replace(".", "#")
-        __Sposob_rozliczenia_Mapowanie0 = Rejestr_Odczytaj("Sposob_rozliczenia_Mapowanie", Nothing).ToString
+        __Sposob_rozliczenia_Mapowanie_Tekst = Rejestr_Odczytaj("Sposob_rozliczenia_Mapowanie", Nothing).ToString
         ' A fresh list on every call, so running the refresh twice does not keep entries from an
         ' earlier read.
         __Sposob_rozliczenia_Mapowanie = New ArrayList '---- wczytywane ponizej
 
         Try
             '---- wczytywane ponizej
-            __Sposob_rozliczenia_Mapowanie1 = __Sposob_rozliczenia_Mapowanie0.Split(";")
+            __Sposob_rozliczenia_Mapowanie_Wpisy = __Sposob_rozliczenia_Mapowanie_Tekst.Split(";")
             ' Each ";" entry becomes one String array split on "#". Example: "A#1;B#2" gives
             ' {"A","1"} and {"B","2"}; an empty setting gives one array holding a single empty
             ' string.
-            For Each _W1 As String In __Sposob_rozliczenia_Mapowanie1
+            For Each _W1 As String In __Sposob_rozliczenia_Mapowanie_Wpisy
                 __Sposob_rozliczenia_Mapowanie.Add(_W1.Split("#"))
             Next
         Catch ex As Exception
@@ -170,16 +170,16 @@ Module Module_KNT
     ''' </summary>
     Public Function Dodaj_KNT(pom_tab_TraNag_row As DataRow) As String
 
-        Dim Kontrahent As String
+        Dim _Nip As String
         Dim pom_XML As String = ""
 
-        Kontrahent = pom_tab_TraNag_row("Nip")
+        _Nip = pom_tab_TraNag_row("Nip")
         ' An empty Nip marks a final customer: Finalny is 1 and no NipE element is written.
-        If Kontrahent <> "" Then
+        If _Nip <> "" Then
             ' IIf evaluates both branches, so the Akronim column is read even when the tax number
             ' is used as the short name; the row must carry that column either way.
-            pom_XML += "<Akronim>" & IIf(__dodawac_KNT_po_NIP, Kontrahent, pom_tab_TraNag_row("Akronim")) & "</Akronim>"
-            pom_XML += "<NipE>" & Kontrahent & "</NipE>"
+            pom_XML += "<Akronim>" & IIf(__dodawac_KNT_po_NIP, _Nip, pom_tab_TraNag_row("Akronim")) & "</Akronim>"
+            pom_XML += "<NipE>" & _Nip & "</NipE>"
             pom_XML += "<Finalny>" & 0 & "</Finalny>"
         Else
             pom_XML += "<Akronim>" & pom_tab_TraNag_row("Akronim") & "</Akronim>"
